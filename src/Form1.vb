@@ -140,6 +140,9 @@ Partial Public Class Form1
             Me.Width = formW
             Me.Height = formH
         End If
+        ' Under Mono the designer's font scaling resizes the form before its controls, which then
+        ' stand scaled from the right edge: place them once more.
+        Form1_Resize(Me, EventArgs.Empty)
     End Sub
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Save_cook()
