@@ -71,4 +71,42 @@ Public Class JobsTests
         f.Close()
         Assert.Equal(sid, Start().sid)
     End Sub
+
+    <Fact>
+    Sub HomeAndFavoritesLoadOnceTheBrowserIsReady()
+        Dim f = Start()
+        f.cefok = False
+        f.Button1.PerformClick()
+        f.Button2.PerformClick()
+        Pump()
+        Assert.Equal(site & "?pcver=" & version, Url(f))
+        f.cefok = True
+        f.Button2.PerformClick()
+        Pump()
+        Assert.Equal(site & "favorites.shtml", Url(f))
+        f.Button1.PerformClick()
+        Pump()
+        Assert.Equal(site, Url(f))
+    End Sub
+
+    <Fact>
+    Sub FollowsThePlayersTitle()
+        Dim player = Process.Start(New ProcessStartInfo("xterm", "-class kugou_ui -T ""周杰伦 - 晴天 - 酷狗音乐""") With {.UseShellExecute = False})
+        Try
+            Dim f = Start()
+            f.ComboBox1.Text = "酷狗音乐"
+            Dim expected = site & "index.shtml?kw=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("周杰伦 - 晴天"))) & "&base64=Y"
+            For i = 1 To 50
+                Tick(f)
+                If Url(f) = expected Then Exit For
+            Next
+            Assert.Equal(expected, Url(f))
+            f.Button1.PerformClick()
+            Tick(f)
+            Assert.Equal(site, Url(f))
+            Assert.Equal("酷狗音乐", Ini("gc"))
+        Finally
+            player.Kill()
+        End Try
+    End Sub
 End Class
