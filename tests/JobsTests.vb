@@ -116,7 +116,7 @@ Public Class JobsTests
             f.Button1.PerformClick()
             Tick(f)
             Assert.Equal(site, Url(f))
-            Assert.Equal("酷狗音乐", Ini("gc"))
+            Assert.Equal("酷狗音乐", Start().ComboBox1.Text)
         Finally
             player.Kill()
         End Try
@@ -184,7 +184,7 @@ Public Class JobsTests
         Assert.Equal(New Point(edge, 200), f.Location)
         Assert.True(f.Panel1.Visible)
         Assert.True(Tray(f).Visible)
-        Assert.Equal("True", Ini("tb"))
+        Assert.True(Start().CheckBox2.Checked)
     End Sub
 
     <Fact>
@@ -228,10 +228,10 @@ Public Class JobsTests
     <Fact>
     Sub KeepsTheMinimumSizeAndLayoutAndRestoresTheGeometry()
         Dim f = Start()
+        Assert.Equal(f.Width - 95, f.CheckBox2.Left)
         f.Size = New Size(300, 300)
         Assert.Equal(New Size(350, 435), f.Size)
         Assert.False(f.Button1.Visible)
-        Assert.Equal(f.Width - 95, f.CheckBox2.Left)
         f.Size = New Size(600, 500)
         Assert.True(f.Button2.Visible)
         f.Location = New Point(120, 130)
