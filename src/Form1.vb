@@ -175,6 +175,8 @@ Partial Public Class Form1
         End If
     End Sub
     Private Sub Save_cook()
+        ' Scripts throw until the browser is initialized, and the saved cookies are kept then.
+        If cefok = False Then Exit Sub
         Dim js As String = "document.cookie"
         Dim task__ As Threading.Tasks.Task(Of CefSharp.JavascriptResponse) = browser.EvaluateScriptAsync(js)
         ' This blocks until the page returns document.cookie, so the cookies are written before

@@ -241,6 +241,13 @@ Public Class JobsTests
         Assert.Equal(New Point(g.m_coWidth - g.Width - 50, 50), g.Location)
         f.Close()
         Assert.Equal(New Rectangle(120, 130, 600, 500), Start().Bounds)
+        ' Closed when its window exists but its browser is not yet initialized.
+        Dim early As New Form1()
+        forms.Add(early)
+        Dim window = early.Handle
+        early.Location = New Point(140, 150)
+        early.Close()
+        Assert.Equal("140", Ini("X"))
     End Sub
 
     <Fact>
