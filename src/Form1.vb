@@ -148,10 +148,12 @@ Partial Public Class Form1
     End Sub
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Save_cook()
-        WriteINI("config", "W", Width.ToString, inipath)
-        WriteINI("config", "H", Height.ToString, inipath)
-        WriteINI("config", "X", Location.X.ToString, inipath)
-        WriteINI("config", "Y", Location.Y.ToString, inipath)
+        ' A minimized window keeps its normal size and position in RestoreBounds.
+        Dim normal As Rectangle = If(WindowState = FormWindowState.Minimized, RestoreBounds, Bounds)
+        WriteINI("config", "W", normal.Width.ToString, inipath)
+        WriteINI("config", "H", normal.Height.ToString, inipath)
+        WriteINI("config", "X", normal.X.ToString, inipath)
+        WriteINI("config", "Y", normal.Y.ToString, inipath)
     End Sub
     Private Sub Form1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         ' The minimum size is 350×435. The controls are placed relative to the right edge, and the
