@@ -15,9 +15,9 @@ Partial Public Class Form1
     Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String, ByVal lpFileName As String) As Int32
     Public Function GetINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As String
         Dim SecBuffer As String
-        ' This pads the buffer to 256 spaces, and that length is also passed to the API as the
-        ' buffer size.
-        SecBuffer = LSet(SecBuffer, 256)
+        ' This pads the buffer to 32767 spaces, room for the saved cookies, and that length is also
+        ' passed to the API as the buffer size.
+        SecBuffer = LSet(SecBuffer, 32767)
         GetPrivateProfileString(Section, AppName, lpDefault, SecBuffer, Len(SecBuffer), FileName)
         ' The value ends at the first null character the API writes.
         GetINI = Strings.Left(SecBuffer, InStr(SecBuffer, vbNullChar) - 1)

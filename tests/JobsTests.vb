@@ -253,11 +253,12 @@ Public Class JobsTests
     <Fact>
     Sub LoginCookiesComeBackWhenTheyHoldAToken()
         Dim f = Start()
-        Browser(f).GetMainFrame().ExecuteJavaScriptAsync("document.cookie='token=abc; path=/'", "", 0)
+        Dim token = "token=" & New String("x"c, 300)
+        Browser(f).GetMainFrame().ExecuteJavaScriptAsync("document.cookie='" & token & "; path=/'", "", 0)
         f.Close()
-        Assert.Equal("pcver=" & version & "; token=abc", Ini("cookies"))
+        Assert.Equal("pcver=" & version & "; " & token, Ini("cookies"))
         Dim g = Start()
-        Assert.Contains("token=abc", Cookies(g))
+        Assert.Contains(token, Cookies(g))
         g.WriteINI("config", "cookies", "uid=7", profile)
         Assert.DoesNotContain("uid=7", Cookies(Start()))
     End Sub
