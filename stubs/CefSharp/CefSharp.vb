@@ -89,7 +89,6 @@ Namespace CefSharp.WinForms
         Inherits Control
         Private ReadOnly address As String
         Private ReadOnly browser As New Browser()
-        Private initialized As Boolean
 
         Public Event IsBrowserInitializedChanged As EventHandler(Of IsBrowserInitializedChangedEventArgs)
         Public Event FrameLoadEnd As EventHandler(Of FrameLoadEndEventArgs)
@@ -100,7 +99,6 @@ Namespace CefSharp.WinForms
 
         Protected Overrides Sub OnHandleCreated(e As EventArgs)
             MyBase.OnHandleCreated(e)
-            initialized = True
             RaiseEvent IsBrowserInitializedChanged(Me, New IsBrowserInitializedChangedEventArgs With {.IsBrowserInitialized = True})
             Load(address)
         End Sub
@@ -122,7 +120,7 @@ Namespace CefSharp.WinForms
 
         ''' <summary>Throws until the browser is initialized, as CefSharp does.</summary>
         Public Function EvaluateScriptAsync(script As String) As Task(Of JavascriptResponse)
-            If Not initialized Then Throw New Exception("The browser has not been initialized.")
+            If Not IsHandleCreated Then Throw New Exception("The browser has not been initialized.")
             Return Task.FromResult(New JavascriptResponse With {.Result = browser.MainFrame.Evaluate(script)})
         End Function
 
