@@ -13,17 +13,17 @@ Partial Public Class Form1
     Private Declare Ansi Function GetWindowTextLength Lib "user32" Alias "GetWindowTextLengthA" (ByVal hwnd As IntPtr) As Int32
     Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
     Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String, ByVal lpFileName As String) As Int32
-    Public Function GetINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As String
-        Dim SecBuffer As String
+    Public Function GetINI(ByVal Section As String, ByVal KeyName As String, ByVal lpDefault As String, ByVal FileName As String) As String
+        Dim ValueBuffer As String
         ' This pads the buffer to 32767 spaces, room for the saved cookies, and that length is also
         ' passed to the API as the buffer size.
-        SecBuffer = LSet(SecBuffer, 32767)
-        GetPrivateProfileString(Section, AppName, lpDefault, SecBuffer, Len(SecBuffer), FileName)
+        ValueBuffer = LSet(ValueBuffer, 32767)
+        GetPrivateProfileString(Section, KeyName, lpDefault, ValueBuffer, Len(ValueBuffer), FileName)
         ' The value ends at the first null character the API writes.
-        GetINI = Strings.Left(SecBuffer, InStr(SecBuffer, vbNullChar) - 1)
+        GetINI = Strings.Left(ValueBuffer, InStr(ValueBuffer, vbNullChar) - 1)
     End Function
-    Public Function WriteINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As Long
-        WriteINI = WritePrivateProfileString(Section, AppName, lpDefault, FileName)
+    Public Function WriteINI(ByVal Section As String, ByVal KeyName As String, ByVal Value As String, ByVal FileName As String) As Long
+        WriteINI = WritePrivateProfileString(Section, KeyName, Value, FileName)
     End Function
     Private WithEvents browser As ChromiumWebBrowser
     Dim thisname As String
