@@ -179,12 +179,11 @@ Partial Public Class Form1
     Private Sub Save_cook()
         ' Scripts throw until the browser is initialized, and the saved cookies are kept then.
         If cefok = False Then Exit Sub
-        Dim js As String = "document.cookie"
-        Dim task__ As Threading.Tasks.Task(Of CefSharp.JavascriptResponse) = browser.EvaluateScriptAsync(js)
+        Dim cookieTask As Threading.Tasks.Task(Of CefSharp.JavascriptResponse) = browser.EvaluateScriptAsync("document.cookie")
         ' This blocks until the page returns document.cookie, so the cookies are written before
         ' the window geometry.
-        task__.Wait()
-        WriteINI("config", "cookies", task__.Result.Result, inipath)
+        cookieTask.Wait()
+        WriteINI("config", "cookies", cookieTask.Result.Result, inipath)
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If cefok = True Then browser.Load("https://www.songkey.example/")
@@ -243,8 +242,7 @@ Partial Public Class Form1
         ' "QSAtIEI=", which is sent as "QSAtIEI%3D".
         keyword = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(keyword))
         keyword = UrlEncode(keyword)
-        Dim xlz As String = "https://www.songkey.example/index.shtml?kw=" & keyword & "&base64=Y"
-        browser.Load(xlz)
+        browser.Load("https://www.songkey.example/index.shtml?kw=" & keyword & "&base64=Y")
     End Sub
     ''' <summary>
     ''' A character is kept as is when HttpUtility encodes it to a single character, as with
