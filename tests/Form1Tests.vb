@@ -1,7 +1,7 @@
 Imports CefSharp.WinForms
 
-''' <summary>The jobs of ../shared/JOBS.md, each driven through Form1 as the program builds it.</summary>
-Public Class JobsTests
+''' <summary>What the program does, each driven through Form1 as the program builds it.</summary>
+Public Class Form1Tests
     Implements IDisposable
     ReadOnly profile As String = Application.UserAppDataPath & "/brivatec.db"
     ReadOnly version As String = GetType(Form1).Assembly.GetName().Version.ToString()
